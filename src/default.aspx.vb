@@ -62,22 +62,22 @@ Public Class default_aspx
 
         ' The provider is prepended here, so the configured connection string must not carry its
         ' own Provider entry.
-        Dim objConnection As OleDbConnection = New OleDbConnection("Provider=MSOLEDBSQL;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
+        Using objConnection As OleDbConnection = New OleDbConnection("Provider=MSOLEDBSQL;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
 
-        objConnection.Open()
-        Dim strSQL As String = "SELECT Version, BuildNo FROM [SystemSettings]"
-        Dim oleDbCommand As New OleDbCommand(strSQL, objConnection)
+            objConnection.Open()
+            Dim strSQL As String = "SELECT Version, BuildNo FROM [SystemSettings]"
+            Using oleDbCommand As New OleDbCommand(strSQL, objConnection)
 
-        ' Every row is read and dropped. An empty table skips the loop and still counts as a
-        ' completed round trip.
-        Dim oleDbDataReader As OleDbDataReader = oleDbCommand.ExecuteReader
-        If oleDbDataReader.HasRows = True Then
-            While oleDbDataReader.Read()
-            End While
-        End If
-        oleDbDataReader.Dispose()
-        oleDbCommand.Dispose()
-        objConnection.Dispose()
+                ' Every row is read and dropped. An empty table skips the loop and still counts as a
+                ' completed round trip.
+                Using oleDbDataReader As OleDbDataReader = oleDbCommand.ExecuteReader
+                    If oleDbDataReader.HasRows = True Then
+                        While oleDbDataReader.Read()
+                        End While
+                    End If
+                End Using
+            End Using
+        End Using
 
         ' Abandon only ends the session once the request finishes, so the store is emptied here
         ' first for the rest of this request.

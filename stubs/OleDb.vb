@@ -4,6 +4,7 @@
 ' database, and the page's SQL runs on it as it is.
 Namespace System.Data.OleDb
 Public Class OleDbConnection
+    Implements IDisposable
 
     Friend ReadOnly Connection As Global.System.Data.Common.DbConnection
 
@@ -19,12 +20,13 @@ Public Class OleDbConnection
         Connection.Open()
     End Sub
 
-    Public Sub Dispose()
+    Public Sub Dispose() Implements IDisposable.Dispose
         Connection.Dispose()
     End Sub
 End Class
 
 Public Class OleDbCommand
+    Implements IDisposable
 
     Private ReadOnly Command As Global.System.Data.Common.DbCommand
 
@@ -37,12 +39,13 @@ Public Class OleDbCommand
         Return New OleDbDataReader(Command.ExecuteReader())
     End Function
 
-    Public Sub Dispose()
+    Public Sub Dispose() Implements IDisposable.Dispose
         Command.Dispose()
     End Sub
 End Class
 
 Public Class OleDbDataReader
+    Implements IDisposable
 
     Private ReadOnly Reader As Global.System.Data.Common.DbDataReader
 
@@ -60,7 +63,7 @@ Public Class OleDbDataReader
         Return Reader.Read()
     End Function
 
-    Public Sub Dispose()
+    Public Sub Dispose() Implements IDisposable.Dispose
         Reader.Dispose()
     End Sub
 End Class

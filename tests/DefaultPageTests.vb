@@ -29,6 +29,11 @@ Public Class DefaultPageTests
             Using response As HttpWebResponse = Fetch(Nothing)
                 Assert.Equal(HttpStatusCode.InternalServerError, response.StatusCode)
             End Using
+            ' The failed round trip must still close its connection: no process keeps the file open.
+            Dim info As New Diagnostics.ProcessStartInfo("find", "/proc -maxdepth 3 -lname *" & Path.GetFileName(database)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+            Using find As Diagnostics.Process = Diagnostics.Process.Start(info)
+                Assert.Equal("", find.StandardOutput.ReadToEnd())
+            End Using
         Finally
             File.Delete(database)
             File.Move(database & ".saved", database)
