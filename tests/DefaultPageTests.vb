@@ -30,7 +30,7 @@ Public Class DefaultPageTests
                 Assert.Equal(HttpStatusCode.InternalServerError, response.StatusCode)
             End Using
             ' The failed round trip must still close its connection: no process keeps the file open.
-            Dim info As New Diagnostics.ProcessStartInfo("find", "/proc -maxdepth 3 -lname *" & Path.GetFileName(database)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+            Dim info As New Diagnostics.ProcessStartInfo("find", "/proc -maxdepth 3 -lname *" & Path.GetFileName(database)) With {.UseShellExecute = False, .RedirectStandardOutput = True}
             Using find As Diagnostics.Process = Diagnostics.Process.Start(info)
                 Assert.Equal("", find.StandardOutput.ReadToEnd())
             End Using
